@@ -1,5 +1,3 @@
-Imports System.Net
-
 '测试用：在 127.0.0.1 的空闲端口上提供 VersionInfo.xml，并按启动的方式执行命令
 Friend Module M_测试服务
 
