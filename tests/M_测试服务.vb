@@ -14,10 +14,10 @@ Friend Module M_测试服务
         Dim 服务 As New HttpListener
         服务.Prefixes.Add("http://127.0.0.1:" & 端口 & "/")
         服务.Start()
+        Dim 字节 As Byte() = Text.Encoding.UTF8.GetBytes(正文)
         Threading.Tasks.Task.Run(Sub()
                                      While True
                                          Dim 请求 As HttpListenerContext = 服务.GetContext()
-                                         Dim 字节 As Byte() = Text.Encoding.UTF8.GetBytes(正文)
                                          请求.Response.OutputStream.Write(字节, 0, 字节.Length)
                                          请求.Response.Close()
                                      End While
