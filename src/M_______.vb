@@ -354,7 +354,7 @@ Public Module M_全局变量函数
     ''' <summary>
     ''' 在WebBrowse完整的情况下，获取网页代码
     ''' </summary>
-    ''' <param name="网页地址">此地址必须是以http://开头的地址才会有效</param>
+    ''' <param name="网页地址">不以http://或https://开头的地址按http://处理</param>
     ''' <param name="CookieHeader">可以通过我分解出来的CookieHeader放置到这里来使用</param>
     ''' <param name="PostPara">为空就使用GET访问，否则使用POST访问</param>
     ''' <param name="编码">记得回车后允许系统自动修改编码</param>
@@ -377,7 +377,7 @@ Public Module M_全局变量函数
 
         Try
             网页地址 = Trim(网页地址)
-            If Not 网页地址.StartsWith("http://") Then 网页地址 = "http://" & 网页地址
+            If Not 网页地址.StartsWith("http://") AndAlso Not 网页地址.StartsWith("https://") Then 网页地址 = "http://" & 网页地址
             Dim T_URI As New Uri(网页地址)
             HTTPR = System.Net.HttpWebRequest.Create(T_URI) '创建请求跟流
             If CookieHeader Is Nothing Then '处理Cookie

@@ -19,6 +19,12 @@ Public Class T_启动
     Sub 升级提示_远程版本较新时把打包的版本号发给主程序_否则发结果()
         Assert.Equal("PostMessageA hwnd=1234 msg=0x1118 wParam=602 lParam=355", 运行("/U 10 /W " & 提供(文档("99.1.0.0", 0))))
         Assert.Equal("PostMessageA hwnd=1234 msg=0x1118 wParam=601 lParam=13", 运行("/U 10 /W " & 提供(文档("1.0.0.0", 0))))
+        'https 地址连到它自己的主机，这里的主机不答 TLS
+        Dim 监听 As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        监听.Start()
+        Dim 连接 = 监听.AcceptTcpClientAsync().ContinueWith(Sub(任务) 任务.Result.Close())
+        启动("/U", "10", "/W", "https://127.0.0.1:" & CType(监听.LocalEndpoint, IPEndPoint).Port & "/VersionInfo.xml", "/Z", 程序)
+        Assert.True(连接.Wait(5000))
     End Sub
 
     <Fact>
