@@ -252,6 +252,7 @@ Public Module M_全局变量函数
                             广告数量 = 附加信息文本.Count
                         End If
 
+                        Dim 随机对象 As New Random
                         For I As Long = 0 To 广告数量 - 1
                             Dim 广告网址 As String = ""
                             Dim 广告匹配类型 As String = ""
@@ -259,7 +260,6 @@ Public Module M_全局变量函数
 
                             Dim 广告随机数 As Long
                             While 次数
-                                Dim 随机对象 As New Random
                                 广告随机数 = 随机对象.Next(0, 附加信息文本.Count)
                                 广告网址 = 附加信息文本.Item(CInt(广告随机数)).InnerText
                                 广告匹配类型 = 附加信息文本.Item(CInt(广告随机数)).Attributes.GetNamedItem("V").Value
