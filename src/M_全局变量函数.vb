@@ -87,11 +87,8 @@ Public Module M_全局变量函数
 
             Next
 
-            Dim 配置信息 As String = ""
-
         Catch ex As Exception
             BL_命令行.升级模式 = 0
-            Dim 配置信息 As String = ""
         End Try
 
     End Sub
@@ -122,7 +119,6 @@ Public Module M_全局变量函数
                             版本数 += CInt(版本组(1)) * (256 ^ 1)
                             版本数 += CInt(版本组(2)) * (256 ^ 2)
                             版本数 += CInt(版本组(3)) << 24
-                            版本数 = 版本数
                         End If
                         发送消息(New IntPtr(BL_命令行.消息句柄), "&H1118", New IntPtr(602), 版本数)
                     Case Else
@@ -186,7 +182,6 @@ Public Module M_全局变量函数
 
             Try
                 XML文档.LoadXml(配置文档)
-                Dim XML节点 As Xml.XmlElement = XML文档.DocumentElement
                 XML目标节点 = XML文档.DocumentElement.GetElementsByTagName("Project")
                 If XML目标节点.Count = 0 Then
                     If BL_命令行.错误警报 Then MsgBox("升级信息有错误，升级失败。")
@@ -208,14 +203,12 @@ Public Module M_全局变量函数
                 附加信息节点 = XML文档.DocumentElement.GetElementsByTagName("number")
                 远程数量 = 附加信息节点.Item(0).Attributes.GetNamedItem("Version").Value
                 附加信息文本 = XML文档.DocumentElement.GetElementsByTagName("Item")
-                Dim Test As String = ""
             Catch ex As Exception
                 Return C_消息模块.M_消息_升级相关.读取Xml数据错误
             End Try
 
             Select Case BL_命令行.升级模式
                 Case M_命令_升级模式.升级提示
-                    Dim 执行函数 As New Process
                     Dim 本地版本 As System.Diagnostics.FileVersionInfo
                     Dim 版本对比 As C_消息模块.M_消息_升级相关
                     '判断主程序的地址
@@ -234,8 +227,6 @@ Public Module M_全局变量函数
                         执行命令 = C_消息模块.M_消息_升级相关.版本校验时错误
                         MsgBox(BL_命令行.主程序文件地址)
                     End Try
-
-                    Dim 参数 As String = ""
 
                 Case M_命令_升级模式.开启升级页面
                     Dim 升级页面 As Uri = 转换网页地址(升级地址)
@@ -286,8 +277,6 @@ Public Module M_全局变量函数
                         '开启网页时错误
                         Return C_消息模块.M_消息_升级相关.开启网站时错误
                     End Try
-
-                    Dim 监控编码 As String = ""
 
                 Case Else
 
@@ -493,7 +482,6 @@ Public Module M_全局变量函数
             Dim cookieRegex As System.Text.RegularExpressions.Regex = New System.Text.RegularExpressions.Regex(";+")
             Dim cookieList As String = cookieRegex.Replace(Cookie, ",")
             cookieList = cookieList.Replace(vbCrLf, "")
-            Dim cookies As String() = cookieList.Split(New [Char]() {","c}, StringSplitOptions.RemoveEmptyEntries)
             Dim cookieContainer As CookieContainer = New CookieContainer
 
             cookieContainer.SetCookies(URI, cookieList)
