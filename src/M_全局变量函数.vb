@@ -63,7 +63,7 @@ Public Module M_全局变量函数
 
         Try
 
-            For I As Double = 0 To Command.Count / 2 - 1
+            For I As Integer = 0 To Command.Count \ 2 - 1
                 Dim 命令动作 As String = Command.Item(I * 2).ToUpper
                 Dim 命令参数 As String = Command.Item(I * 2 + 1)
 
@@ -120,9 +120,9 @@ Public Module M_全局变量函数
                             版本数 += CInt(版本组(2)) * (256 ^ 2)
                             版本数 += CInt(版本组(3)) << 24
                         End If
-                        发送消息(New IntPtr(BL_命令行.消息句柄), "&H1118", New IntPtr(602), 版本数)
+                        发送消息(New IntPtr(BL_命令行.消息句柄), &H1118, New IntPtr(602), 版本数)
                     Case Else
-                        发送消息(New IntPtr(BL_命令行.消息句柄), "&H1118", New IntPtr(601), New IntPtr(结果))
+                        发送消息(New IntPtr(BL_命令行.消息句柄), &H1118, New IntPtr(601), New IntPtr(结果))
                 End Select
             End If
 
@@ -135,12 +135,7 @@ Public Module M_全局变量函数
     End Function
 
     Private Sub 发送消息(ByVal 窗口句柄 As IntPtr, ByVal 消息ID As Integer, ByVal 消息类别 As IntPtr, ByVal 消息内容 As IntPtr)
-        Dim m As Message = New Message
-        m.HWnd = 窗口句柄
-        m.Msg = 消息ID
-        m.WParam = 消息类别
-        m.LParam = 消息内容
-        PostMessage(m.HWnd, m.Msg, m.WParam, m.LParam)
+        PostMessage(窗口句柄, 消息ID, 消息类别, 消息内容)
     End Sub
 
     '执行升级命令
@@ -213,8 +208,7 @@ Public Module M_全局变量函数
                     Dim 版本对比 As C_消息模块.M_消息_升级相关
                     '判断主程序的地址
                     Try
-                        Dim 状态 As Boolean = BL_命令行.主程序文件地址.EndsWith(".exe")
-                        If 状态 Then
+                        If BL_命令行.主程序文件地址.EndsWith(".exe") Then
                             本地版本 = System.Diagnostics.FileVersionInfo.GetVersionInfo(BL_命令行.主程序文件地址)
                             版本对比 = 对比版本(本地版本.FileVersion, 远程版本, XML文档)
                             BL_数据.本地版本 = 本地版本.FileVersion
@@ -249,15 +243,15 @@ Public Module M_全局变量函数
                             Dim 广告匹配类型 As String = ""
                             Dim 次数 As Long = 10000
 
-                            Dim 广告随机数 As Long
+                            Dim 广告随机数 As Integer
                             While 次数
                                 广告随机数 = 随机对象.Next(0, 附加信息文本.Count)
-                                广告网址 = 附加信息文本.Item(CInt(广告随机数)).InnerText
-                                广告匹配类型 = 附加信息文本.Item(CInt(广告随机数)).Attributes.GetNamedItem("V").Value
+                                广告网址 = 附加信息文本.Item(广告随机数).InnerText
+                                广告匹配类型 = 附加信息文本.Item(广告随机数).Attributes.GetNamedItem("V").Value
                                 If 广告网址 = "" Then
                                     次数 -= 1
                                 Else
-                                    附加信息文本.Item(CInt(广告随机数)).InnerText = ""
+                                    附加信息文本.Item(广告随机数).InnerText = ""
                                     次数 = 0
                                 End If
                             End While
@@ -362,7 +356,6 @@ Public Module M_全局变量函数
         Dim HTTPSTEAM As System.IO.Stream = Nothing '请求的流在这里使用，必须释放
         Dim COOKIEArr As New CookieContainer '用于给HTTPR的Cookie赋值
         Dim 返回值 As New 通用返回类型
-        Dim 发送CookieHeader As String = CookieHeader
 
         Try
             网页地址 = Trim(网页地址)
@@ -375,7 +368,7 @@ Public Module M_全局变量函数
                 If CookieHeader = "" Then
                     COOKIEArr = New CookieContainer
                 Else
-                    COOKIEArr = 分解Cookie(T_URI, 发送CookieHeader)
+                    COOKIEArr = 分解Cookie(T_URI, CookieHeader)
                 End If
             End If
 
@@ -406,8 +399,6 @@ Public Module M_全局变量函数
             T_Steam.Close()
             Dim fstream As New System.IO.MemoryStream(DateGet.Length) '设置临时流
             fstream.Write(DateGet, 0, DateGet.Length)
-
-            fstream.Seek(0, System.IO.SeekOrigin.Begin)
 
             返回值.编码名称 = 编码
             返回值.返回格式 = HTTPP.ContentType
@@ -467,7 +458,7 @@ Public Module M_全局变量函数
                 i = stream.Read(tmp, 0, cout)
             End While
 
-            tp = list.ToArray(System.Type.GetType("System.Byte"))
+            tp = list.ToArray(GetType(Byte))
 
             Return tp
         Catch ex As Exception
