@@ -41,19 +41,16 @@ Public Class UC_公告栏
                     ListView_LieBiao.Items.Add(New ListViewItem(New String() {数组(i)}))
                 Next
             Case E_显示方式.分组 '本方式为分组，并处理最后一个组
-                Dim dd As ListViewGroup = Nothing
+                Dim 当前组 As ListViewGroup = Nothing
                 For i As Integer = 0 To 数组.Length - 1
                     If 数组(i).StartsWith(组标记) Then
-                        Dim v As String = Nothing
-                        Dim t As String = Nothing
-                        v = Mid$(数组(i), Len(组标记) + 1, Len(数组(i)))
-                        t = v
-                        dd = ListView_LieBiao.Groups.Add(v, t)
+                        Dim 组名 As String = Mid$(数组(i), Len(组标记) + 1, Len(数组(i)))
+                        当前组 = ListView_LieBiao.Groups.Add(组名, 组名)
                     Else
-                        If dd Is Nothing Then
+                        If 当前组 Is Nothing Then
                             ListView_LieBiao.Items.Add(New ListViewItem(New String() {数组(i)}))
                         Else
-                            ListView_LieBiao.Items.Add(New ListViewItem(New String() {数组(i)}, dd))
+                            ListView_LieBiao.Items.Add(New ListViewItem(New String() {数组(i)}, 当前组))
                         End If
                     End If
                 Next
