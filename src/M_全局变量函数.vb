@@ -298,16 +298,16 @@ Public Module M_全局变量函数
     '此处共四种情况：远程版本较新，本地版本较新，版本相同，无法比较
     Public Function 对比版本(ByVal 本地版本 As String, ByVal 网络版本 As String, ByVal T_XML文档 As System.Xml.XmlDocument) As C_消息模块.M_消息_升级相关
 
-        Dim G, B As String() '用于存储版本信息的数组
+        Dim 本地版本组, 远程版本组 As String() '用于存储版本信息的数组
 
-        B = 网络版本.Split(".") 'B是远程版本
-        G = 本地版本.Split(".")
+        远程版本组 = 网络版本.Split(".")
+        本地版本组 = 本地版本.Split(".")
 
-        If B.Length = 4 And G.Length = 4 Then '四个点，说明版本号没有出入
+        If 远程版本组.Length = 4 And 本地版本组.Length = 4 Then '四个点，说明版本号没有出入
             For I As Integer = 0 To 3 '循环四个版本数据
-                If Val(B(I)) > Val(G(I)) Then '远程的第一数据如果大于本地，说明远程的版本较新
+                If Val(远程版本组(I)) > Val(本地版本组(I)) Then '远程的第一数据如果大于本地，说明远程的版本较新
                     Return C_消息模块.M_消息_升级相关.远程版本较新
-                ElseIf Val(B(I)) = Val(G(I)) Then '获取版本跟本地版本相同时
+                ElseIf Val(远程版本组(I)) = Val(本地版本组(I)) Then '获取版本跟本地版本相同时
                     对比版本 = C_消息模块.M_消息_升级相关.版本号相同
                 Else '本地版本较新时
                     Return C_消息模块.M_消息_升级相关.本地版本较新
