@@ -19,7 +19,7 @@ Public Class T_启动
     Sub 升级提示_远程版本较新时把打包的版本号发给主程序_否则发结果()
         Assert.Equal("PostMessageA hwnd=1234 msg=0x1118 wParam=602 lParam=355", 运行("/U 10 /W " & 提供(文档("99.1.0.0", 0))))
         Assert.Equal("PostMessageA hwnd=1234 msg=0x1118 wParam=602 lParam=" & &HC8000001, 运行("/U 10 /W " & 提供(文档("1.0.0.200", 0))))
-        Assert.Equal("PostMessageA hwnd=1234 msg=0x1118 wParam=601 lParam=13", 运行("/U 10 /W " & 提供(文档("1.0.0.0", 0))))
+        Assert.Equal("PostMessageA hwnd=1234 msg=0x1118 wParam=601 lParam=" & C_消息模块.M_消息_升级相关.版本号相同, 运行("/U 10 /W " & 提供(文档("1.0.0.0", 0))))
         'https 地址连到它自己的主机，这里的主机不答 TLS
         Dim 监听 As New Sockets.TcpListener(IPAddress.Loopback, 0)
         监听.Start()
